@@ -4,7 +4,6 @@ Imports System.Drawing
 Imports System.Web
 Imports System.Web.Security
 Imports System.Web.UI
-Imports System.Web.UI.WebControls
 Imports System.Web.UI.WebControls.WebControl
 Imports System.Web.UI.HtmlControls
 Imports System.Xml
@@ -194,7 +193,6 @@ Partial Public Class ShowWSPrintNew
         Dim dsAlldetail As DataSet
 
         Try
-            Con = Fennoren.Web.Help.Helper.GetConnection
             If Con.State <> ConnectionState.Open Then
                 Con.Open()
             End If
@@ -439,12 +437,12 @@ Partial Public Class ShowWSPrintNew
             Dim PhysicalFileName5 As String
             Dim PhysicalFileName6 As String
 
-            PhysicalFileName1 = HttpContext.Current.Server.MapPath("\shopaid\ZalterixPrintRTF\WSPrint1.txt")
-            PhysicalFileName2 = HttpContext.Current.Server.MapPath("\shopaid\ZalterixPrintRTF\WSPrint2.txt")
-            PhysicalFileName3 = HttpContext.Current.Server.MapPath("\shopaid\ZalterixPrintRTF\WSPrint3.txt")
-            PhysicalFileName4 = HttpContext.Current.Server.MapPath("\shopaid\ZalterixPrintRTF\WSPrint4.txt")
-            PhysicalFileName5 = HttpContext.Current.Server.MapPath("\shopaid\ZalterixPrintRTF\WSPrint5.txt")
-            PhysicalFileName6 = HttpContext.Current.Server.MapPath("\shopaid\ZalterixPrintRTF\WSPrint6.txt")
+            PhysicalFileName1 = HttpContext.Current.Server.MapPath("/shopaid/ZalterixPrintRTF/WSPrint1.txt")
+            PhysicalFileName2 = HttpContext.Current.Server.MapPath("/shopaid/ZalterixPrintRTF/WSPrint2.txt")
+            PhysicalFileName3 = HttpContext.Current.Server.MapPath("/shopaid/ZalterixPrintRTF/WSPrint3.txt")
+            PhysicalFileName4 = HttpContext.Current.Server.MapPath("/shopaid/ZalterixPrintRTF/WSPrint4.txt")
+            PhysicalFileName5 = HttpContext.Current.Server.MapPath("/shopaid/ZalterixPrintRTF/WSPrint5.txt")
+            PhysicalFileName6 = HttpContext.Current.Server.MapPath("/shopaid/ZalterixPrintRTF/WSPrint6.txt")
             If Not System.IO.File.Exists(PhysicalFileName1) Then
                 RWSBillPrint.CellWSPrint1.Text = ""
             Else
@@ -1095,6 +1093,7 @@ Partial Public Class ShowWSPrintNew
             rptViewer.Report = RWSBillPrint
             rptViewer.Visible = True
         Catch ex As Exception
+            ErrorCheck = ErrorCk
             Throw ex
         End Try
 
