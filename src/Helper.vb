@@ -27,14 +27,19 @@ Namespace Global.Fennoren.Web.Help
                 Cmd.Transaction = Trans
                 Cmd.CommandText = "SELECT option_value FROM store_options WHERE store_code = @p0 AND " & Condition
                 For i = 0 To Values.Length - 1
-                    Dim Param As DbParameter = Cmd.CreateParameter()
-                    Param.ParameterName = "p" & i
-                    Param.Value = Values(i)
-                    Cmd.Parameters.Add(Param)
+                    AddParameter(Cmd, "p" & i, Values(i))
                 Next
                 Return CStr(Cmd.ExecuteScalar())
             End Using
         End Function
+
+        ''' <summary>Adds a parameter to the command; one with no name is positional.</summary>
+        Friend Shared Sub AddParameter(ByVal Cmd As DbCommand, ByVal Name As String, ByVal Value As Object)
+            Dim Param As DbParameter = Cmd.CreateParameter()
+            Param.ParameterName = Name
+            Param.Value = Value
+            Cmd.Parameters.Add(Param)
+        End Sub
 
         ''' <summary>The Format pattern for a number with that many decimals.</summary>
         Public Shared Function GetPrecision4FormatFnc(ByVal Precision As Integer) As String
@@ -50,9 +55,7 @@ Namespace Global.Fennoren.Web.Help
                     Con.Open()
                     Cmd.CommandType = CommandType.StoredProcedure
                     Cmd.CommandText = ProcName
-                    Dim Param As DbParameter = Cmd.CreateParameter()
-                    Param.Value = Value
-                    Cmd.Parameters.Add(Param)
+                    AddParameter(Cmd, "", Value)
                     Dim Result = Convert.ToString(Cmd.ExecuteScalar())
                     If Result = "" Then Return "Nothing found for " & Convert.ToString(Value)
                     Return Result

@@ -21,10 +21,7 @@ Namespace Global.Fennoren.Web.Util4WSPrint
                 Cmd.CommandType = CommandType.StoredProcedure
                 Cmd.CommandText = ProcName
                 For Each Entry As DictionaryEntry In Values
-                    Dim Param As DbParameter = Cmd.CreateParameter()
-                    Param.ParameterName = CStr(Entry.Key)
-                    Param.Value = Entry.Value
-                    Cmd.Parameters.Add(Param)
+                    Fennoren.Web.Help.Helper.AddParameter(Cmd, CStr(Entry.Key), Entry.Value)
                 Next
                 Return Convert.ToString(Cmd.ExecuteScalar())
             End Using
