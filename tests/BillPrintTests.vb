@@ -50,6 +50,22 @@ Public Class BillPrintTests
         Assert.DoesNotContain("class=""report""", Html)
     End Sub
 
+    <Fact>
+    Public Sub ReleasesTheDatabaseConnectionsOfEachPrint()
+        Dim Connections = Function()
+                              Using Con = Helper.GetConnection(), Cmd = Con.CreateCommand()
+                                  Con.Open()
+                                  Cmd.CommandText = "SELECT count(*) FROM pg_stat_activity WHERE datname = current_database()"
+                                  Return CLng(Cmd.ExecuteScalar())
+                              End Using
+                          End Function
+        Dim Before = Connections()
+        For i = 1 To 5
+            Assert.Contains("window.print()", ShowBill("BillDate=2026-12-01&BillSeries=WS&BillNumber=17&Mode=Credit"))
+        Next
+        Assert.InRange(Connections() - Before, 0, 2)
+    End Sub
+
     <Theory>
     <InlineData(0, "Rupees Zero Only")>
     <InlineData(13, "Rupees Thirteen Only")>
