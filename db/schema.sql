@@ -1,6 +1,6 @@
 -- The database of the wholesale bill print (PostgreSQL): stores, customers, store options, the wholesale bills and
 -- their lines, and the functions that return them as the XML text that ShowWSPrintNew.aspx reads.
--- Every attribute that the page reads is present: '' where unset.
+-- A NULL value leaves its attribute out: a store's fax, a customer's land line, a line's abatement.
 
 CREATE TABLE stores (
     store_code integer PRIMARY KEY,
@@ -12,7 +12,7 @@ CREATE TABLE stores (
     pincode text NOT NULL DEFAULT '',
     land_line text NOT NULL DEFAULT '',
     mobile text NOT NULL DEFAULT '',
-    fax text NOT NULL DEFAULT '',
+    fax text,
     email text NOT NULL DEFAULT '',
     tin_number text NOT NULL DEFAULT '',
     cst_number text NOT NULL DEFAULT ''
@@ -26,7 +26,7 @@ CREATE TABLE customers (
     ca_address3 text NOT NULL DEFAULT '',
     ca_city_name text NOT NULL DEFAULT '',
     ca_pin_code text NOT NULL DEFAULT '',
-    ca_land_line text NOT NULL DEFAULT '',
+    ca_land_line text,
     ca_mobile text NOT NULL DEFAULT '',
     tin_number text NOT NULL DEFAULT '',
     cst_number text NOT NULL DEFAULT ''
@@ -112,7 +112,7 @@ RETURNS text LANGUAGE sql STABLE AS $$
     SELECT CASE "Mode"
     WHEN 'Header' THEN (
         SELECT xmlelement(name "BillInfo", xmlagg(xmlelement(name "BillHeader", xmlattributes(
-            coalesce(abate::text, '') AS "Abate", accessable_value AS "AccessableValue",
+            abate AS "Abate", accessable_value AS "AccessableValue",
             coalesce(hcenvat::text, '') AS "HCenvat", cenvat AS "CenVAT")) ORDER BY line_number))::text
         FROM ws_bill_lines
         WHERE store_code = "SCode"::integer AND bill_date = "BillDate"::date AND bill_series = "BSeries" AND bill_number = "BNumber"

@@ -261,8 +261,8 @@ Partial Public Class ShowWSPrintNew
 
             Dim CityName As String = sStorenode.Attributes("CityName").Value
 
-            If sStorenode.Attributes("StoreBrandName").Value IsNot Nothing Then
-                If sStorenode.Attributes("Address1").Value IsNot Nothing Then
+            If sStorenode.Attributes("StoreBrandName") IsNot Nothing Then
+                If sStorenode.Attributes("Address1") IsNot Nothing Then
                     If sStorenode.Attributes("StoreBrandName").Value = sStorenode.Attributes("Address1").Value Then
                         If sStorenode.Attributes("StoreBrandName").Value <> "" Then
                             RWSBillPrint.storebrandname.Text = sStorenode.Attributes("StoreBrandName").Value
@@ -278,15 +278,15 @@ Partial Public Class ShowWSPrintNew
                     End If
                 End If
             End If
-            If sStorenode.Attributes("Address2").Value IsNot Nothing Then
+            If sStorenode.Attributes("Address2") IsNot Nothing Then
                 If sStorenode.Attributes("Address2").Value <> "" Then
                     sAddress.Append(sStorenode.Attributes("Address2").Value)
                     sAddress.Append(vbNewLine)
                 End If
             End If
-            If sStorenode.Attributes("Address3").Value IsNot Nothing Then
+            If sStorenode.Attributes("Address3") IsNot Nothing Then
                 If sStorenode.Attributes("Address3").Value <> "" Then
-                    If sStorenode.Attributes("Pincode").Value IsNot Nothing AndAlso sStorenode.Attributes("Pincode").Value <> "" Then
+                    If sStorenode.Attributes("Pincode") IsNot Nothing AndAlso sStorenode.Attributes("Pincode").Value <> "" Then
                         sAddress.Append(sStorenode.Attributes("Address3").Value & " - " & sStorenode.Attributes("Pincode").Value)
                         sAddress.Append(vbNewLine)
                     Else
@@ -295,22 +295,22 @@ Partial Public Class ShowWSPrintNew
                     End If
                 End If
             End If
-            If sStorenode.Attributes("LandLine").Value IsNot Nothing Then
+            If sStorenode.Attributes("LandLine") IsNot Nothing Then
                 If sStorenode.Attributes("LandLine").Value <> "" Then
                     sAddress.Append("Ph.no : " & sStorenode.Attributes("LandLine").Value)
                 End If
             End If
-            If sStorenode.Attributes("Mobile").Value IsNot Nothing Then
+            If sStorenode.Attributes("Mobile") IsNot Nothing Then
                 If sStorenode.Attributes("Mobile").Value <> "" Then
                     sAddress.Append(" Mobile : " & sStorenode.Attributes("Mobile").Value)
                 End If
             End If
-            If sStorenode.Attributes("Fax").Value IsNot Nothing AndAlso sStorenode.Attributes("Fax").Value <> "" Then
+            If sStorenode.Attributes("Fax") IsNot Nothing AndAlso sStorenode.Attributes("Fax").Value <> "" Then
                 sAddress.Append(" Fax : " & sStorenode.Attributes("Fax").Value & vbNewLine)
             Else
-                If sStorenode.Attributes("LandLine").Value IsNot Nothing Then
+                If sStorenode.Attributes("LandLine") IsNot Nothing Then
                     If sStorenode.Attributes("LandLine").Value <> "" Then
-                        If sStorenode.Attributes("Mobile").Value IsNot Nothing Then
+                        If sStorenode.Attributes("Mobile") IsNot Nothing Then
                             If sStorenode.Attributes("Mobile").Value <> "" Then
                                 sAddress.Append(vbNewLine)
                             End If
@@ -320,24 +320,24 @@ Partial Public Class ShowWSPrintNew
 
                 End If
             End If
-            If sStorenode.Attributes("Email").Value IsNot Nothing Then
+            If sStorenode.Attributes("Email") IsNot Nothing Then
                 If sStorenode.Attributes("Email").Value <> "" Then
                     sAddress.Append("Email : " & sStorenode.Attributes("Email").Value)
                 End If
             End If
             RWSBillPrint.lblCurrentCustDetails1.Text = sAddress.ToString
 
-            If sStorenode.Attributes("TINNumber").Value IsNot Nothing Then
+            If sStorenode.Attributes("TINNumber") IsNot Nothing Then
                 If sStorenode.Attributes("TINNumber").Value <> "" Then
-                    If sStorenode.Attributes("CSTNumber").Value <> "" Then
-                        If sStorenode.Attributes("Email").Value IsNot Nothing Then
+                    If sStorenode.Attributes("CSTNumber") IsNot Nothing AndAlso sStorenode.Attributes("CSTNumber").Value <> "" Then
+                        If sStorenode.Attributes("Email") IsNot Nothing Then
                             If sStorenode.Attributes("Email").Value <> "" Then
                                 sAddress.Append(vbNewLine)
                             End If
                         End If
                         sAddress.Append("TIN No-" & sStorenode.Attributes("TINNumber").Value & ",")
                     Else
-                        If sStorenode.Attributes("Email").Value IsNot Nothing Then
+                        If sStorenode.Attributes("Email") IsNot Nothing Then
                             If sStorenode.Attributes("Email").Value <> "" Then
                                 sAddress.Append(vbNewLine)
                             End If
@@ -348,7 +348,7 @@ Partial Public Class ShowWSPrintNew
                 End If
             End If
 
-            If sStorenode.Attributes("CSTNumber").Value IsNot Nothing Then
+            If sStorenode.Attributes("CSTNumber") IsNot Nothing Then
                 If sStorenode.Attributes("CSTNumber").Value <> "" Then
                     sAddress.Append("CST-" & sStorenode.Attributes("CSTNumber").Value)
                 End If
@@ -368,8 +368,8 @@ Partial Public Class ShowWSPrintNew
             End If
             sStorenode = xmlAllDetails.SelectSingleNode("//CustomerDetails/Customer")
 
-            If sStorenode.Attributes("CustomerName").Value IsNot Nothing Then
-                If sStorenode.Attributes("CAAddress1").Value IsNot Nothing Then
+            If sStorenode.Attributes("CustomerName") IsNot Nothing Then
+                If sStorenode.Attributes("CAAddress1") IsNot Nothing Then
                     If sStorenode.Attributes("CustomerName").Value = sStorenode.Attributes("CAAddress1").Value Then
                         If sStorenode.Attributes("CustomerName").Value <> "" Then
                             sItemWithDeatils.Append("M/s. " & sStorenode.Attributes("CustomerName").Value & Chr(13) & Chr(10))
@@ -385,43 +385,43 @@ Partial Public Class ShowWSPrintNew
                 End If
             End If
 
-            If sStorenode.Attributes("CAAddress2").Value IsNot Nothing Then
+            If sStorenode.Attributes("CAAddress2") IsNot Nothing Then
                 If sStorenode.Attributes("CAAddress2").Value <> "" Then
                     sItemWithDeatils.Append(sStorenode.Attributes("CAAddress2").Value & "," & Chr(13) & Chr(10))
                 End If
             End If
 
-            If sStorenode.Attributes("CAAddress3").Value IsNot Nothing Then
+            If sStorenode.Attributes("CAAddress3") IsNot Nothing Then
                 If sStorenode.Attributes("CAAddress3").Value <> "" Then
                     sItemWithDeatils.Append(sStorenode.Attributes("CAAddress3").Value & "," & Chr(13) & Chr(10))
                 End If
             End If
 
 
-            If sStorenode.Attributes("CAPinCode").Value IsNot Nothing Then
+            If sStorenode.Attributes("CAPinCode") IsNot Nothing Then
                 If sStorenode.Attributes("CAPinCode").Value <> "" Then
                     sItemWithDeatils.Append(sStorenode.Attributes("CACityName").Value & " - " & sStorenode.Attributes("CAPinCode").Value & "." & Chr(13) & Chr(10))
                 End If
             End If
 
-            If sStorenode.Attributes("CALandLine").Value IsNot Nothing Then
+            If sStorenode.Attributes("CALandLine") IsNot Nothing Then
                 If sStorenode.Attributes("CALandLine").Value <> "" Then
                     sItemWithDeatils.Append("Phone : " & sStorenode.Attributes("CALandLine").Value & Chr(13) & Chr(10))
                 End If
             End If
-            If sStorenode.Attributes("CAMobile").Value IsNot Nothing Then
+            If sStorenode.Attributes("CAMobile") IsNot Nothing Then
                 If sStorenode.Attributes("CAMobile").Value <> "" Then
                     sItemWithDeatils.Append("Mobile : " & sStorenode.Attributes("CAMobile").Value & Chr(13) & Chr(10))
                 End If
             End If
 
-            If sStorenode.Attributes("TINNumber").Value IsNot Nothing Then
+            If sStorenode.Attributes("TINNumber") IsNot Nothing Then
                 If sStorenode.Attributes("TINNumber").Value <> "" Then
                     sItemWithDeatils.Append("Tin : " & sStorenode.Attributes("TINNumber").Value & Chr(13) & Chr(10))
                 End If
             End If
 
-            If sStorenode.Attributes("CSTNumber").Value IsNot Nothing Then
+            If sStorenode.Attributes("CSTNumber") IsNot Nothing Then
                 If sStorenode.Attributes("CSTNumber").Value <> "" Then
                     sItemWithDeatils.Append("CST : " & sStorenode.Attributes("CSTNumber").Value & Chr(13) & Chr(10))
 
@@ -448,6 +448,7 @@ Partial Public Class ShowWSPrintNew
             Else
                 sr = IO.File.OpenText(PhysicalFileName1)
                 RWSBillPrint.CellWSPrint1.Text = sr.ReadToEnd
+                sr.Close()
             End If
 
             If Not System.IO.File.Exists(PhysicalFileName2) Then
@@ -455,6 +456,7 @@ Partial Public Class ShowWSPrintNew
             Else
                 sr = IO.File.OpenText(PhysicalFileName2)
                 RWSBillPrint.CellWSPrint2.Text = sr.ReadToEnd
+                sr.Close()
             End If
 
             If Not System.IO.File.Exists(PhysicalFileName3) Then
@@ -462,6 +464,7 @@ Partial Public Class ShowWSPrintNew
             Else
                 sr = IO.File.OpenText(PhysicalFileName3)
                 RWSBillPrint.CellWSPrint3.Text = sr.ReadToEnd
+                sr.Close()
             End If
 
             If Not System.IO.File.Exists(PhysicalFileName4) Then
@@ -469,6 +472,7 @@ Partial Public Class ShowWSPrintNew
             Else
                 sr = IO.File.OpenText(PhysicalFileName4)
                 RWSBillPrint.CellWSPrint4.Text = sr.ReadToEnd
+                sr.Close()
             End If
 
             If Not System.IO.File.Exists(PhysicalFileName5) Then
@@ -476,6 +480,7 @@ Partial Public Class ShowWSPrintNew
             Else
                 sr = IO.File.OpenText(PhysicalFileName5)
                 RWSBillPrint.CellWSPrint5.Text = sr.ReadToEnd
+                sr.Close()
             End If
 
             If Not System.IO.File.Exists(PhysicalFileName6) Then
@@ -483,6 +488,7 @@ Partial Public Class ShowWSPrintNew
             Else
                 sr = IO.File.OpenText(PhysicalFileName6)
                 RWSBillPrint.CellWSPrint6.Text = sr.ReadToEnd
+                sr.Close()
             End If
             ErrorCk = "TransactionValidity"
             ''trans valid
@@ -645,8 +651,8 @@ Partial Public Class ShowWSPrintNew
 
             If Not HNode.Attributes.GetNamedItem("Abate") Is Nothing Or Not HNode.Attributes.GetNamedItem("AccessableValue") Is Nothing Then
 
-                If HNode.Attributes("Abate").Value <> "" Or HNode.Attributes("AccessableValue").Value <> "" Then
-                    RWSBillPrint.CellAccessableValue.Text = "Value (" & HNode.Attributes("Abate").Value & "% On MRP)" _
+                If HNode.Attributes("Abate")?.Value <> "" Or HNode.Attributes("AccessableValue")?.Value <> "" Then
+                    RWSBillPrint.CellAccessableValue.Text = "Value (" & HNode.Attributes("Abate")?.Value & "% On MRP)" _
     & " - RS. " _
     & Format(MRPVal, PrecisionText)
 
@@ -734,7 +740,7 @@ Partial Public Class ShowWSPrintNew
                 Sadr3 = ""
                 Sadr2 = ""
                 Sadr5 = ""
-                Dim drArticleCode As DataRow() = dtableWSPrint.Select("AlternateProductCodes='" & drWSaleDetail("AlternateProductCodes") & "' AND Style='" & drWSaleDetail("GarmentTypeDesc") & "'")
+                Dim drArticleCode As DataRow() = dtableWSPrint.Select("AlternateProductCodes='" & drWSaleDetail("AlternateProductCodes").ToString.Replace("'", "''") & "' AND Style='" & drWSaleDetail("GarmentTypeDesc").ToString.Replace("'", "''") & "'")
                 If (drArticleCode.Length > 0) Then
                     SizeRow = dtableWSPrint.Rows.IndexOf(drArticleCode(0))
                     Dim sizeAr1, sizeAr2 As String()

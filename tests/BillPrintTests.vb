@@ -26,8 +26,8 @@ Public Class BillPrintTests
         For Each Expected In {"<div>Fennoren Knits</div>", "12 Mill Road<br/>Gandhi Nagar<br/>Tiruppur - 641601",
                               "M/s. Sri Murugan Textiles<br/>5 Bazaar Street", "<td>INVOICE</td>", "<td>WS/17</td>", "<td>01/12/2026</td>",
                               "<td>1</td><td>6109</td><td>A100</td><td>RN</td><td></td><td>5/3</td>", "<td>120/150</td>", "<td>1050.00</td>",
-                              "<td>10</td>", "<td>1852.50</td>", "<td>1879.80</td>", "<td>1973.79</td>", "<td>Round Off</td><td>0.21</td>",
-                              "<td>Grand Total</td><td>1974.00</td>", "Rupees One Thousand Nine Hundred Seventy Four Only",
+                              "<td>B200</td><td>Boy&#39;s</td>", "<td>10</td>", "<td>1852.50</td>", "<td>1879.80</td>", "<td>1973.79</td>",
+                              "<td>Round Off</td><td>0.21</td>", "<td>Grand Total</td><td>1974.00</td>", "Rupees One Thousand Nine Hundred Seventy Four Only",
                               "Goods once sold will not be taken back.", "window.print()"}
             Assert.Contains(Expected, Html)
         Next

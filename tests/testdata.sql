@@ -1,5 +1,6 @@
--- Test data for the bill print tests: store 901 with its options, a customer, a sale of three lines
--- (two of them article A100 style RN in sizes 80 and 110) and an invalid sales return. Loaded anew before each run.
+-- Test data for the bill print tests: store 901 (no fax) with its options, a customer (no land line), a sale of three
+-- lines (two of them article A100 style RN in sizes 80 and 110, one style Boy's) and an invalid sales return (no
+-- abatement). Loaded anew before each run.
 DELETE FROM ws_bill_lines WHERE store_code = 901;
 DELETE FROM ws_bills WHERE store_code = 901;
 DELETE FROM store_options WHERE store_code = 901;
@@ -22,5 +23,5 @@ INSERT INTO ws_bill_lines (store_code, bill_date, bill_series, bill_number, line
     garment_type_desc, size_desc, quantity, rate, abate, accessable_value, hcenvat, cenvat)
 VALUES (901, '2026-12-01', 'WS', 17, 1, '6109', 'Cotton Vest', 'A100', 'RN', '80', 5, 120.00, 30, 420.00, 2, 8.40),
        (901, '2026-12-01', 'WS', 17, 2, '6109', 'Cotton Vest', 'A100', 'RN', '110', 3, 150.00, 30, 315.00, 2, 6.30),
-       (901, '2026-12-01', 'WS', 17, 3, '6109', 'Cotton Brief', 'B200', 'VN', 'M', 10, 90.00, 30, 630.00, 2, 12.60),
+       (901, '2026-12-01', 'WS', 17, 3, '6109', 'Cotton Brief', 'B200', 'Boy''s', 'M', 10, 90.00, 30, 630.00, 2, 12.60),
        (901, '2026-12-03', 'SR', 4, 1, '6109', 'Cotton Vest', 'A100', 'RN', '40', 2, 120.00, NULL, 0, NULL, 0);
