@@ -500,7 +500,7 @@ Partial Public Class ShowWSPrintNew
                     Dim strDispValue = Fennoren.Web.Help.Helper.GetOptionValue(1, 119, StoreCode, Con, Nothing)
                     If strDispValue <> "" Then
 
-                        RWSBillPrint.Watermark.Text = strDispValue.ToString.ToUpper
+                        RWSBillPrint.Watermark.Text = strDispValue.ToUpper
 
                         RWSBillPrint.Watermark.TextDirection = DevExpress.XtraPrinting.Drawing.DirectionMode.ForwardDiagonal
 
@@ -594,7 +594,7 @@ Partial Public Class ShowWSPrintNew
             If HTNode.Attributes.GetNamedItem("DiscountPercentage") IsNot Nothing Then
 
                 If HTNode.Attributes("DiscountPercentage").Value <> "" Then
-                    RWSBillPrint.lblDiscountAmt.Text = "Less Disc" & "(" + CType(HTNode.Attributes("DiscountPercentage").Value, String) + ")"
+                    RWSBillPrint.lblDiscountAmt.Text = "Less Disc" & "(" + HTNode.Attributes("DiscountPercentage").Value + ")"
                 End If
 
             End If
