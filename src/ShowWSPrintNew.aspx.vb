@@ -83,7 +83,7 @@ Partial Public Class ShowWSPrintNew
     End Sub
     Sub CreatePrint(ByVal BillDate As String, ByVal BillSeries As String, ByVal BillNo As Integer, ByVal StoreCode As Object, ByVal Mode As Object)
         Dim sPrintInfo As New StringBuilder
-        Dim sItemWithDeatils As New StringBuilder
+        Dim sCustomerAddress As New StringBuilder
         Dim HXML As String
         Dim HTXML As String
         Dim DXML As String
@@ -372,14 +372,14 @@ Partial Public Class ShowWSPrintNew
                 If sStorenode.Attributes("CAAddress1") IsNot Nothing Then
                     If sStorenode.Attributes("CustomerName").Value = sStorenode.Attributes("CAAddress1").Value Then
                         If sStorenode.Attributes("CustomerName").Value <> "" Then
-                            sItemWithDeatils.Append("M/s. " & sStorenode.Attributes("CustomerName").Value & vbCrLf)
+                            sCustomerAddress.Append("M/s. " & sStorenode.Attributes("CustomerName").Value & vbCrLf)
                         End If
                     Else
                         If sStorenode.Attributes("CustomerName").Value <> "" Then
-                            sItemWithDeatils.Append("M/s. " & sStorenode.Attributes("CustomerName").Value & vbCrLf)
+                            sCustomerAddress.Append("M/s. " & sStorenode.Attributes("CustomerName").Value & vbCrLf)
                         End If
                         If sStorenode.Attributes("CAAddress1").Value <> "" Then
-                            sItemWithDeatils.Append(sStorenode.Attributes("CAAddress1").Value & vbCrLf)
+                            sCustomerAddress.Append(sStorenode.Attributes("CAAddress1").Value & vbCrLf)
                         End If
                     End If
                 End If
@@ -387,48 +387,48 @@ Partial Public Class ShowWSPrintNew
 
             If sStorenode.Attributes("CAAddress2") IsNot Nothing Then
                 If sStorenode.Attributes("CAAddress2").Value <> "" Then
-                    sItemWithDeatils.Append(sStorenode.Attributes("CAAddress2").Value & "," & vbCrLf)
+                    sCustomerAddress.Append(sStorenode.Attributes("CAAddress2").Value & "," & vbCrLf)
                 End If
             End If
 
             If sStorenode.Attributes("CAAddress3") IsNot Nothing Then
                 If sStorenode.Attributes("CAAddress3").Value <> "" Then
-                    sItemWithDeatils.Append(sStorenode.Attributes("CAAddress3").Value & "," & vbCrLf)
+                    sCustomerAddress.Append(sStorenode.Attributes("CAAddress3").Value & "," & vbCrLf)
                 End If
             End If
 
 
             If sStorenode.Attributes("CAPinCode") IsNot Nothing Then
                 If sStorenode.Attributes("CAPinCode").Value <> "" Then
-                    sItemWithDeatils.Append(sStorenode.Attributes("CACityName").Value & " - " & sStorenode.Attributes("CAPinCode").Value & "." & vbCrLf)
+                    sCustomerAddress.Append(sStorenode.Attributes("CACityName").Value & " - " & sStorenode.Attributes("CAPinCode").Value & "." & vbCrLf)
                 End If
             End If
 
             If sStorenode.Attributes("CALandLine") IsNot Nothing Then
                 If sStorenode.Attributes("CALandLine").Value <> "" Then
-                    sItemWithDeatils.Append("Phone : " & sStorenode.Attributes("CALandLine").Value & vbCrLf)
+                    sCustomerAddress.Append("Phone : " & sStorenode.Attributes("CALandLine").Value & vbCrLf)
                 End If
             End If
             If sStorenode.Attributes("CAMobile") IsNot Nothing Then
                 If sStorenode.Attributes("CAMobile").Value <> "" Then
-                    sItemWithDeatils.Append("Mobile : " & sStorenode.Attributes("CAMobile").Value & vbCrLf)
+                    sCustomerAddress.Append("Mobile : " & sStorenode.Attributes("CAMobile").Value & vbCrLf)
                 End If
             End If
 
             If sStorenode.Attributes("TINNumber") IsNot Nothing Then
                 If sStorenode.Attributes("TINNumber").Value <> "" Then
-                    sItemWithDeatils.Append("Tin : " & sStorenode.Attributes("TINNumber").Value & vbCrLf)
+                    sCustomerAddress.Append("Tin : " & sStorenode.Attributes("TINNumber").Value & vbCrLf)
                 End If
             End If
 
             If sStorenode.Attributes("CSTNumber") IsNot Nothing Then
                 If sStorenode.Attributes("CSTNumber").Value <> "" Then
-                    sItemWithDeatils.Append("CST : " & sStorenode.Attributes("CSTNumber").Value & vbCrLf)
+                    sCustomerAddress.Append("CST : " & sStorenode.Attributes("CSTNumber").Value & vbCrLf)
 
                 End If
             End If
 
-            RWSBillPrint.lblSupplierAddress.Text = sItemWithDeatils.ToString
+            RWSBillPrint.lblSupplierAddress.Text = sCustomerAddress.ToString
 
             Dim PhysicalFileName1 As String
             Dim PhysicalFileName2 As String
