@@ -129,7 +129,7 @@ Partial Public Class ShowWSPrintNew
         Dim BFXML As XmlDocument
         Dim CNXML As XmlDocument
         Dim Adr3Xml As XmlDocument
-        Dim Sadr1, Sadr2, Sadr3, Sadr4, Sadr5, Sadr6 As String
+        Dim QtyCell, AmountCell, SecondQty, SecondAmount As String
         Dim Sprod As String
         Dim QtyRow As DataRow
         Dim AmtRow As DataRow
@@ -183,9 +183,9 @@ Partial Public Class ShowWSPrintNew
         Dim SrNo As String
         Dim ProductName As String
         Dim Style As String
-        Dim size1Temp As Double
+        Dim quantity As Double
         Dim totalQuantity As Double
-        Dim totalAmount As Double
+        Dim rate As Double
         Dim dtableWSPrint As DataTable
         Dim reader As System.IO.StringReader
         Dim readerh As System.IO.StringReader
@@ -734,279 +734,279 @@ Partial Public Class ShowWSPrintNew
             SLNo = 1
             For Each drWSaleDetail In dsWSaleDetail.Tables(0).Rows
                 sizedesc = drWSaleDetail("SizeDesc")
-                size1Temp = drWSaleDetail("Quantity")
-                totalAmount = drWSaleDetail("Amount")
-                Sadr1 = ""
-                Sadr3 = ""
-                Sadr2 = ""
-                Sadr5 = ""
+                quantity = drWSaleDetail("Quantity")
+                rate = drWSaleDetail("Amount")
+                QtyCell = ""
+                SecondQty = ""
+                AmountCell = ""
+                SecondAmount = ""
                 Dim drArticleCode As DataRow() = dtableWSPrint.Select("AlternateProductCodes='" & drWSaleDetail("AlternateProductCodes").ToString.Replace("'", "''") & "' AND Style='" & drWSaleDetail("GarmentTypeDesc").ToString.Replace("'", "''") & "'")
                 If (drArticleCode.Length > 0) Then
                     SizeRow = dtableWSPrint.Rows.IndexOf(drArticleCode(0))
-                    Dim sizeAr1, sizeAr2 As String()
+                    Dim QtyParts, AmountParts As String()
                     If sizedesc = "40" Or sizedesc = "30" Or sizedesc = "80" Or sizedesc = "M" Or sizedesc = "110" Then
-                        Sadr1 = IIf(Not dtableWSPrint.Rows(SizeRow)("Size2") Is DBNull.Value, dtableWSPrint.Rows(SizeRow)("Size2"), 0)
+                        QtyCell = IIf(Not dtableWSPrint.Rows(SizeRow)("Size2") Is DBNull.Value, dtableWSPrint.Rows(SizeRow)("Size2"), 0)
 
-                        sizeAr1 = Sadr1.Split("/")
-                        Sadr2 = IIf(Not dtableWSPrint.Rows(SizeRow + 1)("Size2") Is DBNull.Value, dtableWSPrint.Rows(SizeRow + 1)("Size2"), 0)
-                        sizeAr2 = Sadr2.Split("/")
-                        If sizeAr1.Count = 1 Then
-                            Sadr3 = 0
+                        QtyParts = QtyCell.Split("/")
+                        AmountCell = IIf(Not dtableWSPrint.Rows(SizeRow + 1)("Size2") Is DBNull.Value, dtableWSPrint.Rows(SizeRow + 1)("Size2"), 0)
+                        AmountParts = AmountCell.Split("/")
+                        If QtyParts.Count = 1 Then
+                            SecondQty = 0
                         Else
-                            Sadr3 = sizeAr1(1)
+                            SecondQty = QtyParts(1)
                         End If
-                        If sizeAr2.Count = 1 Then
-                            Sadr5 = 0
+                        If AmountParts.Count = 1 Then
+                            SecondAmount = 0
                         Else
-                            Sadr5 = sizeAr2(1)
+                            SecondAmount = AmountParts(1)
                         End If
 
 
                         If sizedesc = "80" Or sizedesc = "40" Then
 
-                            If CType(Sadr3, Double) = 0 Then
-                                Sadr3 = "/0"
+                            If CType(SecondQty, Double) = 0 Then
+                                SecondQty = "/0"
                             Else
-                                Sadr3 = "/" & Sadr3
+                                SecondQty = "/" & SecondQty
                             End If
-                            dtableWSPrint.Rows(SizeRow)("Size2") = CType(sizeAr1(0), Double) + size1Temp & Sadr3
+                            dtableWSPrint.Rows(SizeRow)("Size2") = CType(QtyParts(0), Double) + quantity & SecondQty
 
-                            If CType(Sadr5, Double) = 0 Then
-                                Sadr5 = "/0"
+                            If CType(SecondAmount, Double) = 0 Then
+                                SecondAmount = "/0"
                             Else
-                                Sadr5 = "/" & Sadr5
+                                SecondAmount = "/" & SecondAmount
                             End If
-                            dtableWSPrint.Rows(SizeRow + 1)("Size2") = totalAmount & Sadr5
+                            dtableWSPrint.Rows(SizeRow + 1)("Size2") = rate & SecondAmount
 
                         ElseIf sizedesc = "110" Or sizedesc = "30" Then
-                            If sizeAr1(0) = "" Then
-                                sizeAr1(0) = "0/"
+                            If QtyParts(0) = "" Then
+                                QtyParts(0) = "0/"
                             Else
-                                sizeAr1(0) = sizeAr1(0) & "/"
+                                QtyParts(0) = QtyParts(0) & "/"
                             End If
-                            dtableWSPrint.Rows(SizeRow)("Size2") = sizeAr1(0) & CType(Sadr3, Double) + size1Temp
+                            dtableWSPrint.Rows(SizeRow)("Size2") = QtyParts(0) & CType(SecondQty, Double) + quantity
 
-                            If sizeAr2(0) = "" Then
-                                sizeAr2(0) = "0/"
+                            If AmountParts(0) = "" Then
+                                AmountParts(0) = "0/"
                             Else
-                                sizeAr2(0) = sizeAr2(0) & "/"
+                                AmountParts(0) = AmountParts(0) & "/"
                             End If
-                            dtableWSPrint.Rows(SizeRow + 1)("Size2") = sizeAr2(0) & totalAmount
+                            dtableWSPrint.Rows(SizeRow + 1)("Size2") = AmountParts(0) & rate
 
                         Else
-                            dtableWSPrint.Rows(SizeRow)("Size2") = CType(sizeAr1(0), Double) + size1Temp
+                            dtableWSPrint.Rows(SizeRow)("Size2") = CType(QtyParts(0), Double) + quantity
 
-                            dtableWSPrint.Rows(SizeRow + 1)("Size2") = totalAmount
+                            dtableWSPrint.Rows(SizeRow + 1)("Size2") = rate
                         End If
 
                     ElseIf sizedesc = "42" Or sizedesc = "32" Or sizedesc = "85" Or sizedesc = "L" Then
-                        Sadr1 = IIf(Not dtableWSPrint.Rows(SizeRow)("Size3") Is DBNull.Value, dtableWSPrint.Rows(SizeRow)("Size3"), 0)
+                        QtyCell = IIf(Not dtableWSPrint.Rows(SizeRow)("Size3") Is DBNull.Value, dtableWSPrint.Rows(SizeRow)("Size3"), 0)
 
-                        sizeAr1 = Sadr1.Split("/")
-                        Sadr2 = IIf(Not dtableWSPrint.Rows(SizeRow + 1)("Size3") Is DBNull.Value, dtableWSPrint.Rows(SizeRow + 1)("Size3"), 0)
-                        sizeAr2 = Sadr2.Split("/")
-                        If sizeAr1.Count = 1 Then
-                            Sadr3 = 0
+                        QtyParts = QtyCell.Split("/")
+                        AmountCell = IIf(Not dtableWSPrint.Rows(SizeRow + 1)("Size3") Is DBNull.Value, dtableWSPrint.Rows(SizeRow + 1)("Size3"), 0)
+                        AmountParts = AmountCell.Split("/")
+                        If QtyParts.Count = 1 Then
+                            SecondQty = 0
                         Else
-                            Sadr3 = sizeAr1(1)
+                            SecondQty = QtyParts(1)
                         End If
-                        If sizeAr2.Count = 1 Then
-                            Sadr5 = 0
+                        If AmountParts.Count = 1 Then
+                            SecondAmount = 0
                         Else
-                            Sadr5 = sizeAr2(1)
+                            SecondAmount = AmountParts(1)
                         End If
                         If sizedesc = "42" Or sizedesc = "85" Then
 
 
-                            If CType(Sadr3, Double) = 0 Then
-                                Sadr3 = "/0"
+                            If CType(SecondQty, Double) = 0 Then
+                                SecondQty = "/0"
                             Else
-                                Sadr3 = "/" & Sadr3
+                                SecondQty = "/" & SecondQty
                             End If
-                            dtableWSPrint.Rows(SizeRow)("Size3") = CType(sizeAr1(0), Double) + size1Temp & Sadr3
+                            dtableWSPrint.Rows(SizeRow)("Size3") = CType(QtyParts(0), Double) + quantity & SecondQty
 
-                            If CType(Sadr5, Double) = 0 Then
-                                Sadr5 = "/0"
+                            If CType(SecondAmount, Double) = 0 Then
+                                SecondAmount = "/0"
                             Else
-                                Sadr5 = "/" & Sadr5
+                                SecondAmount = "/" & SecondAmount
                             End If
-                            dtableWSPrint.Rows(SizeRow + 1)("Size3") = totalAmount & Sadr5
+                            dtableWSPrint.Rows(SizeRow + 1)("Size3") = rate & SecondAmount
                         Else
 
 
-                            If sizeAr1(0) = "" Then
-                                sizeAr1(0) = "0/"
+                            If QtyParts(0) = "" Then
+                                QtyParts(0) = "0/"
                             Else
-                                sizeAr1(0) = sizeAr1(0) & "/"
+                                QtyParts(0) = QtyParts(0) & "/"
                             End If
-                            dtableWSPrint.Rows(SizeRow)("Size3") = sizeAr1(0) & CType(Sadr3, Double) + size1Temp
+                            dtableWSPrint.Rows(SizeRow)("Size3") = QtyParts(0) & CType(SecondQty, Double) + quantity
 
-                            If sizeAr2(0) = "" Then
-                                sizeAr2(0) = "0/"
+                            If AmountParts(0) = "" Then
+                                AmountParts(0) = "0/"
                             Else
-                                sizeAr2(0) = sizeAr2(0) & "/"
+                                AmountParts(0) = AmountParts(0) & "/"
                             End If
-                            dtableWSPrint.Rows(SizeRow + 1)("Size3") = sizeAr2(0) & totalAmount
+                            dtableWSPrint.Rows(SizeRow + 1)("Size3") = AmountParts(0) & rate
 
                         End If
 
                     ElseIf sizedesc = "44" Or sizedesc = "34" Or sizedesc = "90" Or sizedesc = "XL" Then
-                        Sadr1 = IIf(Not dtableWSPrint.Rows(SizeRow)("Size4") Is DBNull.Value, dtableWSPrint.Rows(SizeRow)("Size4"), 0)
+                        QtyCell = IIf(Not dtableWSPrint.Rows(SizeRow)("Size4") Is DBNull.Value, dtableWSPrint.Rows(SizeRow)("Size4"), 0)
 
-                        sizeAr1 = Sadr1.Split("/")
-                        Sadr2 = IIf(Not dtableWSPrint.Rows(SizeRow + 1)("Size4") Is DBNull.Value, dtableWSPrint.Rows(SizeRow + 1)("Size4"), 0)
-                        sizeAr2 = Sadr2.Split("/")
-                        If sizeAr1.Count = 1 Then
-                            Sadr3 = 0
+                        QtyParts = QtyCell.Split("/")
+                        AmountCell = IIf(Not dtableWSPrint.Rows(SizeRow + 1)("Size4") Is DBNull.Value, dtableWSPrint.Rows(SizeRow + 1)("Size4"), 0)
+                        AmountParts = AmountCell.Split("/")
+                        If QtyParts.Count = 1 Then
+                            SecondQty = 0
                         Else
-                            Sadr3 = sizeAr1(1)
+                            SecondQty = QtyParts(1)
                         End If
-                        If sizeAr2.Count = 1 Then
-                            Sadr5 = 0
+                        If AmountParts.Count = 1 Then
+                            SecondAmount = 0
                         Else
-                            Sadr5 = sizeAr2(1)
+                            SecondAmount = AmountParts(1)
                         End If
 
                         If sizedesc = "44" Or sizedesc = "90" Then
-                            If CType(Sadr3, Double) = 0 Then
-                                Sadr3 = "/0"
+                            If CType(SecondQty, Double) = 0 Then
+                                SecondQty = "/0"
                             Else
-                                Sadr3 = "/" & Sadr3
+                                SecondQty = "/" & SecondQty
                             End If
-                            dtableWSPrint.Rows(SizeRow)("Size4") = CType(sizeAr1(0), Double) + size1Temp & Sadr3
+                            dtableWSPrint.Rows(SizeRow)("Size4") = CType(QtyParts(0), Double) + quantity & SecondQty
 
-                            If CType(Sadr5, Double) = 0 Then
-                                Sadr5 = "/0"
+                            If CType(SecondAmount, Double) = 0 Then
+                                SecondAmount = "/0"
                             Else
-                                Sadr5 = "/" & Sadr5
+                                SecondAmount = "/" & SecondAmount
                             End If
-                            dtableWSPrint.Rows(SizeRow + 1)("Size4") = totalAmount & Sadr5
+                            dtableWSPrint.Rows(SizeRow + 1)("Size4") = rate & SecondAmount
                         Else
-                            If sizeAr1(0) = "" Then
-                                sizeAr1(0) = "0/"
+                            If QtyParts(0) = "" Then
+                                QtyParts(0) = "0/"
                             Else
-                                sizeAr1(0) = sizeAr1(0) & "/"
+                                QtyParts(0) = QtyParts(0) & "/"
                             End If
-                            dtableWSPrint.Rows(SizeRow)("Size4") = sizeAr1(0) & CType(Sadr3, Double) + size1Temp
+                            dtableWSPrint.Rows(SizeRow)("Size4") = QtyParts(0) & CType(SecondQty, Double) + quantity
 
-                            If sizeAr2(0) = "" Then
-                                sizeAr2(0) = "0/"
+                            If AmountParts(0) = "" Then
+                                AmountParts(0) = "0/"
                             Else
-                                sizeAr2(0) = sizeAr2(0) & "/"
+                                AmountParts(0) = AmountParts(0) & "/"
                             End If
-                            dtableWSPrint.Rows(SizeRow + 1)("Size4") = sizeAr2(0) & totalAmount
+                            dtableWSPrint.Rows(SizeRow + 1)("Size4") = AmountParts(0) & rate
                         End If
 
                     ElseIf sizedesc = "46" Or sizedesc = "36" Or sizedesc = "95" Or sizedesc = "XXL" Then
-                        Sadr1 = IIf(Not dtableWSPrint.Rows(SizeRow)("Size5") Is DBNull.Value, dtableWSPrint.Rows(SizeRow)("Size5"), 0)
+                        QtyCell = IIf(Not dtableWSPrint.Rows(SizeRow)("Size5") Is DBNull.Value, dtableWSPrint.Rows(SizeRow)("Size5"), 0)
 
-                        sizeAr1 = Sadr1.Split("/")
-                        Sadr2 = IIf(Not dtableWSPrint.Rows(SizeRow + 1)("Size5") Is DBNull.Value, dtableWSPrint.Rows(SizeRow + 1)("Size5"), 0)
-                        sizeAr2 = Sadr2.Split("/")
-                        If sizeAr1.Count = 1 Then
-                            Sadr3 = 0
+                        QtyParts = QtyCell.Split("/")
+                        AmountCell = IIf(Not dtableWSPrint.Rows(SizeRow + 1)("Size5") Is DBNull.Value, dtableWSPrint.Rows(SizeRow + 1)("Size5"), 0)
+                        AmountParts = AmountCell.Split("/")
+                        If QtyParts.Count = 1 Then
+                            SecondQty = 0
                         Else
-                            Sadr3 = sizeAr1(1)
+                            SecondQty = QtyParts(1)
                         End If
-                        If sizeAr2.Count = 1 Then
-                            Sadr5 = 0
+                        If AmountParts.Count = 1 Then
+                            SecondAmount = 0
                         Else
-                            Sadr5 = sizeAr2(1)
+                            SecondAmount = AmountParts(1)
                         End If
 
                         If sizedesc = "46" Or sizedesc = "95" Then
-                            If CType(Sadr3, Double) = 0 Then
-                                Sadr3 = "/0"
+                            If CType(SecondQty, Double) = 0 Then
+                                SecondQty = "/0"
                             Else
-                                Sadr3 = "/" & Sadr3
+                                SecondQty = "/" & SecondQty
                             End If
-                            dtableWSPrint.Rows(SizeRow)("Size5") = CType(sizeAr1(0), Double) + size1Temp & Sadr3
+                            dtableWSPrint.Rows(SizeRow)("Size5") = CType(QtyParts(0), Double) + quantity & SecondQty
 
-                            If CType(Sadr5, Double) = 0 Then
-                                Sadr5 = "/0"
+                            If CType(SecondAmount, Double) = 0 Then
+                                SecondAmount = "/0"
                             Else
-                                Sadr5 = "/" & Sadr5
+                                SecondAmount = "/" & SecondAmount
                             End If
-                            dtableWSPrint.Rows(SizeRow + 1)("Size5") = totalAmount & Sadr5
+                            dtableWSPrint.Rows(SizeRow + 1)("Size5") = rate & SecondAmount
                         Else
-                            If sizeAr1(0) = "" Then
-                                sizeAr1(0) = "0/"
+                            If QtyParts(0) = "" Then
+                                QtyParts(0) = "0/"
                             Else
-                                sizeAr1(0) = sizeAr1(0) & "/"
+                                QtyParts(0) = QtyParts(0) & "/"
                             End If
-                            dtableWSPrint.Rows(SizeRow)("Size5") = sizeAr1(0) & CType(Sadr3, Double) + size1Temp
+                            dtableWSPrint.Rows(SizeRow)("Size5") = QtyParts(0) & CType(SecondQty, Double) + quantity
 
-                            If sizeAr2(0) = "" Then
-                                sizeAr2(0) = "0/"
+                            If AmountParts(0) = "" Then
+                                AmountParts(0) = "0/"
                             Else
-                                sizeAr2(0) = sizeAr2(0) & "/"
+                                AmountParts(0) = AmountParts(0) & "/"
                             End If
-                            dtableWSPrint.Rows(SizeRow + 1)("Size5") = sizeAr2(0) & totalAmount
+                            dtableWSPrint.Rows(SizeRow + 1)("Size5") = AmountParts(0) & rate
                         End If
 
                     ElseIf sizedesc = "38" Or sizedesc = "100" Then
-                        dtableWSPrint.Rows(SizeRow)("Size6") = IIf(Not dtableWSPrint.Rows(SizeRow)("Size6") Is DBNull.Value, dtableWSPrint.Rows(SizeRow)("Size6"), 0) + size1Temp
-                        dtableWSPrint.Rows(SizeRow + 1)("Size6") = totalAmount
+                        dtableWSPrint.Rows(SizeRow)("Size6") = IIf(Not dtableWSPrint.Rows(SizeRow)("Size6") Is DBNull.Value, dtableWSPrint.Rows(SizeRow)("Size6"), 0) + quantity
+                        dtableWSPrint.Rows(SizeRow + 1)("Size6") = rate
                     Else
-                        Sadr1 = IIf(Not dtableWSPrint.Rows(SizeRow)("Size1") Is DBNull.Value, dtableWSPrint.Rows(SizeRow)("Size1"), 0)
+                        QtyCell = IIf(Not dtableWSPrint.Rows(SizeRow)("Size1") Is DBNull.Value, dtableWSPrint.Rows(SizeRow)("Size1"), 0)
 
-                        sizeAr1 = Sadr1.Split("/")
-                        Sadr2 = IIf(Not dtableWSPrint.Rows(SizeRow + 1)("Size1") Is DBNull.Value, dtableWSPrint.Rows(SizeRow + 1)("Size1"), 0)
-                        sizeAr2 = Sadr2.Split("/")
-                        If sizeAr1.Count = 1 Then
-                            Sadr3 = 0
+                        QtyParts = QtyCell.Split("/")
+                        AmountCell = IIf(Not dtableWSPrint.Rows(SizeRow + 1)("Size1") Is DBNull.Value, dtableWSPrint.Rows(SizeRow + 1)("Size1"), 0)
+                        AmountParts = AmountCell.Split("/")
+                        If QtyParts.Count = 1 Then
+                            SecondQty = 0
                         Else
-                            Sadr3 = sizeAr1(1)
+                            SecondQty = QtyParts(1)
                         End If
-                        If sizeAr2.Count = 1 Then
-                            Sadr4 = 0
+                        If AmountParts.Count = 1 Then
+                            SecondAmount = 0
                         Else
-                            Sadr4 = sizeAr2(1)
+                            SecondAmount = AmountParts(1)
                         End If
                         If sizedesc = "75" Or sizedesc = "39" Then
 
 
-                            If CType(Sadr3, Double) = 0 Then
-                                Sadr3 = "/0"
+                            If CType(SecondQty, Double) = 0 Then
+                                SecondQty = "/0"
                             Else
-                                Sadr3 = "/" & Sadr3
+                                SecondQty = "/" & SecondQty
                             End If
-                            dtableWSPrint.Rows(SizeRow)("Size1") = CType(sizeAr1(0), Double) + size1Temp & Sadr3
+                            dtableWSPrint.Rows(SizeRow)("Size1") = CType(QtyParts(0), Double) + quantity & SecondQty
 
-                            If CType(Sadr4, Double) = 0 Then
-                                Sadr4 = "/0"
+                            If CType(SecondAmount, Double) = 0 Then
+                                SecondAmount = "/0"
                             Else
-                                Sadr4 = "/" & Sadr4
+                                SecondAmount = "/" & SecondAmount
                             End If
 
-                            dtableWSPrint.Rows(SizeRow + 1)("Size1") = totalAmount & Sadr4
+                            dtableWSPrint.Rows(SizeRow + 1)("Size1") = rate & SecondAmount
                         ElseIf sizedesc = "105" Or sizedesc = "28" Then
 
 
-                            If sizeAr1(0) = "" Then
-                                sizeAr1(0) = "0/"
+                            If QtyParts(0) = "" Then
+                                QtyParts(0) = "0/"
                             Else
-                                sizeAr1(0) = sizeAr1(0) & "/"
+                                QtyParts(0) = QtyParts(0) & "/"
                             End If
-                            dtableWSPrint.Rows(SizeRow)("Size1") = sizeAr1(0) & CType(Sadr3, Double) + size1Temp
+                            dtableWSPrint.Rows(SizeRow)("Size1") = QtyParts(0) & CType(SecondQty, Double) + quantity
 
-                            If sizeAr2(0) = "" Then
-                                sizeAr2(0) = "0/"
+                            If AmountParts(0) = "" Then
+                                AmountParts(0) = "0/"
                             Else
-                                sizeAr2(0) = sizeAr2(0) & "/"
+                                AmountParts(0) = AmountParts(0) & "/"
                             End If
 
-                            dtableWSPrint.Rows(SizeRow + 1)("Size1") = sizeAr2(0) & totalAmount
+                            dtableWSPrint.Rows(SizeRow + 1)("Size1") = AmountParts(0) & rate
                         Else
-                            dtableWSPrint.Rows(SizeRow)("Size1") = CType(sizeAr1(0), Double) + size1Temp
-                            dtableWSPrint.Rows(SizeRow + 1)("Size1") = totalAmount
+                            dtableWSPrint.Rows(SizeRow)("Size1") = CType(QtyParts(0), Double) + quantity
+                            dtableWSPrint.Rows(SizeRow + 1)("Size1") = rate
                         End If
                     End If
 
                     ''Total Qty And Amount
 
-                    dtableWSPrint.Rows(SizeRow)("TotalQuantity") = dtableWSPrint.Rows(SizeRow)("TotalQuantity") + size1Temp
-                    dtableWSPrint.Rows(SizeRow + 1)("TotalAmount") = Format(dtableWSPrint.Rows(SizeRow + 1)("TotalAmount") + totalAmount * size1Temp, PrecisionText)
+                    dtableWSPrint.Rows(SizeRow)("TotalQuantity") = dtableWSPrint.Rows(SizeRow)("TotalQuantity") + quantity
+                    dtableWSPrint.Rows(SizeRow + 1)("TotalAmount") = Format(dtableWSPrint.Rows(SizeRow + 1)("TotalAmount") + rate * quantity, PrecisionText)
                 Else
 
                     Dim row4 As DataRow = dtableWSPrint.NewRow
@@ -1018,57 +1018,57 @@ Partial Public Class ShowWSPrintNew
                     row4("Style") = drWSaleDetail("GarmentTypeDesc")
                     If sizedesc = "40" Or sizedesc = "30" Or sizedesc = "80" Or sizedesc = "M" Or sizedesc = "110" Then
                         If sizedesc = "80" Or sizedesc = "40" Then
-                            row4("Size2") = size1Temp & "/0"
-                            row5("Size2") = totalAmount & "/0"
+                            row4("Size2") = quantity & "/0"
+                            row5("Size2") = rate & "/0"
                         ElseIf sizedesc = "110" Or sizedesc = "30" Then
-                            row4("Size2") = "0" & "/" & size1Temp
-                            row5("Size2") = "0" & "/" & totalAmount
+                            row4("Size2") = "0" & "/" & quantity
+                            row5("Size2") = "0" & "/" & rate
                         Else
-                            row4("Size2") = size1Temp
-                            row5("Size2") = totalAmount
+                            row4("Size2") = quantity
+                            row5("Size2") = rate
                         End If
 
                     ElseIf sizedesc = "42" Or sizedesc = "32" Or sizedesc = "85" Or sizedesc = "L" Then
                         If sizedesc = "42" Or sizedesc = "85" Then
-                            row4("Size3") = size1Temp & "/0"
-                            row5("Size3") = totalAmount & "/0"
+                            row4("Size3") = quantity & "/0"
+                            row5("Size3") = rate & "/0"
                         ElseIf sizedesc = "32" Or sizedesc = "L" Then
-                            row4("Size3") = "0" & "/" & size1Temp
-                            row5("Size3") = "0" & "/" & totalAmount
+                            row4("Size3") = "0" & "/" & quantity
+                            row5("Size3") = "0" & "/" & rate
                         End If
 
                     ElseIf sizedesc = "44" Or sizedesc = "34" Or sizedesc = "90" Or sizedesc = "XL" Then
                         If sizedesc = "44" Or sizedesc = "90" Then
-                            row4("Size4") = size1Temp & "/0"
-                            row5("Size4") = totalAmount & "/0"
+                            row4("Size4") = quantity & "/0"
+                            row5("Size4") = rate & "/0"
                         Else
-                            row4("Size4") = "0" & "/" & size1Temp
-                            row5("Size4") = "0" & "/" & totalAmount
+                            row4("Size4") = "0" & "/" & quantity
+                            row5("Size4") = "0" & "/" & rate
                         End If
                     ElseIf sizedesc = "46" Or sizedesc = "36" Or sizedesc = "95" Or sizedesc = "XXL" Then
                         If sizedesc = "46" Or sizedesc = "95" Then
-                            row4("Size5") = size1Temp & "/0"
-                            row5("Size5") = totalAmount & "/0"
+                            row4("Size5") = quantity & "/0"
+                            row5("Size5") = rate & "/0"
                         Else
-                            row4("Size5") = "0" & "/" & size1Temp
-                            row5("Size5") = "0" & "/" & totalAmount
+                            row4("Size5") = "0" & "/" & quantity
+                            row5("Size5") = "0" & "/" & rate
                         End If
                     ElseIf sizedesc = "38" Or sizedesc = "100" Then
-                        row4("size6") = size1Temp
-                        row5("Size6") = totalAmount
+                        row4("size6") = quantity
+                        row5("Size6") = rate
                     ElseIf sizedesc = "75" Or sizedesc = "39" Then
-                        row4("size1") = size1Temp & "/0"
-                        row5("Size1") = totalAmount & "/0"
+                        row4("size1") = quantity & "/0"
+                        row5("Size1") = rate & "/0"
                     ElseIf sizedesc = "105" Or sizedesc = "28" Then
-                        row4("size1") = "0" & "/" & size1Temp
-                        row5("Size1") = "0" & "/" & totalAmount
+                        row4("size1") = "0" & "/" & quantity
+                        row5("Size1") = "0" & "/" & rate
                     Else
-                        row4("size1") = size1Temp
-                        row5("Size1") = totalAmount
+                        row4("size1") = quantity
+                        row5("Size1") = rate
                     End If
 
-                    row4("TotalQuantity") = size1Temp
-                    row5("TotalAmount") = Format(totalAmount * size1Temp, PrecisionText)
+                    row4("TotalQuantity") = quantity
+                    row5("TotalAmount") = Format(rate * quantity, PrecisionText)
                     dtableWSPrint.Rows.Add(row4)
                     dtableWSPrint.Rows.Add(row5)
 
